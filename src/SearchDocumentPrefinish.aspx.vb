@@ -84,7 +84,7 @@ Partial Class Inventory_SearchDocumentPrefinish
         If Request.QueryString("ROPOAction") IsNot Nothing Then
             ROPOAction = Request.QueryString("ROPOAction")
         End If
-        pms_url = "&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&ROPOAction" & ROPOAction & "&InvenID=" & HttpUtility.UrlEncode(Request.QueryString("InvenID"))
+        pms_url = "&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&ROPOAction=" & ROPOAction & "&InvenID=" & HttpUtility.UrlEncode(Request.QueryString("InvenID"))
         Dim ErrorText As String = ""
         Dim listShop As New List(Of ClsWebInventory.Shop_Data)
         ClsWebInventory.Shops.InventoryDefault(objDB, objCnn, staffRoleID, listShop, ErrorText)
