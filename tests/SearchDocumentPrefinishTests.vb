@@ -21,7 +21,8 @@ Public Class SearchDocumentPrefinishTests
             formFields(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
         Next
         For Each m As Match In Regex.Matches(html, "<select name=""(\w+)""")
-            If SelectedValue(html, m.Groups(1).Value) <> "" Then formFields(m.Groups(1).Value) = SelectedValue(html, m.Groups(1).Value)
+            Dim value As String = SelectedValue(html, m.Groups(1).Value)
+            If value <> "" Then formFields(m.Groups(1).Value) = value
         Next
         For i As Integer = 0 To fields.Length - 1 Step 2
             formFields(fields(i)) = fields(i + 1)
@@ -29,8 +30,12 @@ Public Class SearchDocumentPrefinishTests
         Return client.PostAsync(query, New FormUrlEncodedContent(formFields)).Result
     End Function
 
+    Private Shared Function PostBackStartPage(ByVal ParamArray fields() As String) As String
+        Return PostBack(StartPage, GetPage(StartPage), fields).Content.ReadAsStringAsync().Result
+    End Function
+
     Private Shared Function Search(ByVal ParamArray fields() As String) As String
-        Return PostBack(StartPage, GetPage(StartPage), fields.Concat({"__EVENTTARGET", "btnSearchDocument"}).ToArray()).Content.ReadAsStringAsync().Result
+        Return PostBackStartPage(fields.Concat({"__EVENTTARGET", "btnSearchDocument"}).ToArray())
     End Function
 
     Private Shared Function DocumentNumbers(ByVal html As String) As List(Of String)
@@ -88,7 +93,7 @@ Public Class SearchDocumentPrefinishTests
     <InlineData("2")>
     <InlineData("9")>
     Public Sub PageTwoOrOnePastTheLastShowsRowsFrom51(ByVal page As String)
-        Dim html As String = PostBack(StartPage, GetPage(StartPage), "ddlDisplay", page).Content.ReadAsStringAsync().Result
+        Dim html As String = PostBackStartPage("ddlDisplay", page)
         Assert.Equal(Enumerable.Range(51, 10), RowNumbers(html))
         Assert.Equal("2", SelectedValue(html, "ddlDisplay"))
     End Sub
