@@ -124,8 +124,8 @@ Partial Class Inventory_SearchDocumentPrefinish
         If Request.Form("ddlDisplay") IsNot Nothing Then
             If IsNumeric(Request.Form("ddlDisplay")) Then
                 Dim Dates(2) As String
-                Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
-                Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), CInt(RdoDoce_DdlDay.SelectedValue))
+                Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), Math.Min(CInt(RdoDocs_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue))))
+                Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), Math.Min(CInt(RdoDoce_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue))))
                 SearchDocument(CInt(documentTypeID), CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
             End If
         End If
@@ -438,15 +438,15 @@ Partial Class Inventory_SearchDocumentPrefinish
 
         If (RdoDocs_DdlYear.SelectedValue > -1 And RdoDocs_DdlMonth.SelectedValue > -1 And RdoDocs_DdlDay.SelectedValue > -1 And _
             RdoDoce_DdlYear.SelectedValue > -1 And RdoDoce_DdlMonth.SelectedValue > -1 And RdoDoce_DdlDay.SelectedValue > -1) Then
-            Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
-            Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), CInt(RdoDoce_DdlDay.SelectedValue))
+            Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), Math.Min(CInt(RdoDocs_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue))))
+            Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), Math.Min(CInt(RdoDoce_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue))))
             SearchDocument(CInt(documentTypeID), CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
         End If
     End Sub
 
     Protected Sub btnBack_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBack.ServerClick
         Dim namePageForm As String = ""
-        namePageForm = requestFormID & ".aspx?Action=" & ActionForm.LoadOldDocument & pms_url
+        namePageForm = HttpUtility.UrlEncode(requestFormID) & ".aspx?Action=" & ActionForm.LoadOldDocument & pms_url
         Response.Redirect(namePageForm & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID"))
     End Sub
 End Class

@@ -80,6 +80,9 @@ Public Class SearchDocumentPrefinishTests
         Dim html As String = Search("RdoDocs_DdlYear", lastMonth.Year, "RdoDocs_DdlMonth", lastMonth.Month, "RdoDocs_DdlDay", lastMonth.Day,
                                     "RdoDoce_DdlYear", lastMonth.Year, "RdoDoce_DdlMonth", lastMonth.Month, "RdoDoce_DdlDay", lastMonth.Day)
         Assert.Equal({"PF-0064"}, DocumentNumbers(html))
+        html = Search("ddlInv", "2", "RdoDocs_DdlYear", Now.Year - 1, "RdoDocs_DdlMonth", "2", "RdoDocs_DdlDay", "30",
+                      "RdoDoce_DdlYear", Now.Year + 1, "RdoDoce_DdlMonth", "4", "RdoDoce_DdlDay", "31")
+        Assert.Equal({"PF-0063"}, DocumentNumbers(html))
     End Sub
 
     <Fact>
@@ -111,6 +114,9 @@ Public Class SearchDocumentPrefinishTests
         Dim response As HttpResponseMessage = PostBack(query, GetPage(query), "__EVENTTARGET", "btnBack")
         Assert.Equal(HttpStatusCode.Found, response.StatusCode)
         Assert.EndsWith("/PrefinishDocument.aspx?Action=1&LangID=2&StaffID=1&StaffRoleID=1&ROPOAction=0&InvenID=1&DocumentID=7&DocumentShopID=1", response.Headers.Location.ToString())
+        Dim offSite As String = query.Replace("requestFormID=PrefinishDocument", "requestFormID=http://example.org/PrefinishDocument")
+        response = PostBack(offSite, GetPage(offSite), "__EVENTTARGET", "btnBack")
+        Assert.Equal(client.BaseAddress.Authority, New Uri(client.BaseAddress, response.Headers.Location).Authority)
     End Sub
 
     <Fact>
