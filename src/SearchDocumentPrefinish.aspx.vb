@@ -24,7 +24,6 @@ Partial Class Inventory_SearchDocumentPrefinish
     Private objCnn As New MySql.Data.MySqlClient.MySqlConnection
     Private docData As POSInventoryPOROModule.PrefinishDocument_Data
     Private objInv As POSInventoryPOROModule.POSInventoryPOROModule
-    Private InvC As CultureInfo = CultureInfo.InvariantCulture
     Private ListLangData As New List(Of pRoMiSeLanguage.Language_Data)
     Dim InvId As Integer
     Private langID As Integer = 2
@@ -116,14 +115,12 @@ Partial Class Inventory_SearchDocumentPrefinish
                 ShowDocumentStatus(ActionSearchForm.SearchDocumentNormal)
             End If
             ddlDocumentStatus.SelectedValue = 1
-            Dim Dates(2) As String
             Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
             Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), CInt(RdoDoce_DdlDay.SelectedValue))
             SearchDocument(CInt(documentTypeID), CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
         End If
         If Request.Form("ddlDisplay") IsNot Nothing Then
             If IsNumeric(Request.Form("ddlDisplay")) Then
-                Dim Dates(2) As String
                 Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), Math.Min(CInt(RdoDocs_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue))))
                 Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), Math.Min(CInt(RdoDoce_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue))))
                 SearchDocument(CInt(documentTypeID), CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
@@ -132,7 +129,6 @@ Partial Class Inventory_SearchDocumentPrefinish
     End Sub
     Sub SetLanguage()
         Try
-            Dim i As Integer = 0
             Dim LangFile As String = "Language02.xml"
             Dim xmlPath As String = Request.PhysicalApplicationPath
             xmlPath = xmlPath & "\Resources\"
@@ -162,20 +158,8 @@ Partial Class Inventory_SearchDocumentPrefinish
         End Try
     End Sub
     Sub ShowReport(ByVal objData As List(Of POSInventoryPOROModule.SearchDocumentResult_Data))
-        Dim resultText As String = ""
-        Dim htbl As String = ""
         Dim namePageCurrent As String = ""
         Dim ddlDisplaySelect As Integer
-        Dim irpt05 As Integer = 0
-        Dim irpt06 As Integer = 0
-        Dim irpt07 As Integer = 0
-        Dim irpt01 As Integer = 0
-        Dim irpt02 As Integer = 0
-        Dim irpt03 As Integer = 0
-        Dim irpt04 As Integer = 0
-        Dim irpt08 As Integer = 0
-        Dim irpt09 As Integer = 0
-        Dim irpt10 As Integer = 0
         If Request.Form("ddlDisplay") Is Nothing Then
             ddlDisplaySelect = 1
         ElseIf IsNumeric(Request.Form("ddlDisplay")) Then
@@ -434,8 +418,6 @@ Partial Class Inventory_SearchDocumentPrefinish
     End Sub
 
     Protected Sub btnSearchDocument_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearchDocument.ServerClick
-        Dim Dates(2) As String
-
         If (RdoDocs_DdlYear.SelectedValue > -1 And RdoDocs_DdlMonth.SelectedValue > -1 And RdoDocs_DdlDay.SelectedValue > -1 And _
             RdoDoce_DdlYear.SelectedValue > -1 And RdoDoce_DdlMonth.SelectedValue > -1 And RdoDoce_DdlDay.SelectedValue > -1) Then
             Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), Math.Min(CInt(RdoDocs_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue))))
