@@ -117,13 +117,13 @@ Partial Class Inventory_SearchDocumentPrefinish
             ddlDocumentStatus.SelectedValue = 1
             Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
             Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), CInt(RdoDoce_DdlDay.SelectedValue))
-            SearchDocument(CInt(documentTypeID), CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
+            SearchDocument(documentTypeID, CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
         End If
         If Request.Form("ddlDisplay") IsNot Nothing Then
             If IsNumeric(Request.Form("ddlDisplay")) Then
                 Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), Math.Min(CInt(RdoDocs_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue))))
                 Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), Math.Min(CInt(RdoDoce_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue))))
-                SearchDocument(CInt(documentTypeID), CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
+                SearchDocument(documentTypeID, CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
             End If
         End If
     End Sub
@@ -188,7 +188,7 @@ Partial Class Inventory_SearchDocumentPrefinish
         strResult.Append("<tbody>")
         If objData.Count > 0 Then
             totalItem = objData.Count
-            totalPage = Convert.ToDouble(String.Format("{0:N}", Math.Ceiling(totalItem / itemDisplay)))
+            totalPage = Math.Ceiling(totalItem / itemDisplay)
             If ddlDisplaySelect > totalPage Then
                 ddlDisplaySelect = System.Math.Round(totalPage)
                 start = Math.Round((totalPage - 1) * Convert.ToInt32(itemDisplay))
@@ -362,22 +362,20 @@ Partial Class Inventory_SearchDocumentPrefinish
         Dim errMsg As String = ""
         Dim listInv As New List(Of POSInventoryPOROModule.ListInventory_Data)
         objInv.ListInventoryName(staffRoleID, 12, listInv, errMsg)
-        Dim strInvQuery As String
-        Dim tmp As String = ""
+        Dim strInvQuery As String = ""
         If docInvID = -1 Then
             If listInv.Count > 0 Then
                 For u As Integer = 0 To listInv.Count - 1
-                    If tmp = "" Then
-                        tmp = listInv(u).InventoryID
+                    If strInvQuery = "" Then
+                        strInvQuery = listInv(u).InventoryID
                     Else
-                        tmp = tmp & "," & listInv(u).InventoryID
+                        strInvQuery = strInvQuery & "," & listInv(u).InventoryID
                     End If
                 Next
             End If
         Else
-            tmp = docInvID
+            strInvQuery = docInvID
         End If
-        strInvQuery = tmp
         Dim strStatusQuery As String = ""
         If docStatus = -1 Then
             strStatusQuery = -1
@@ -385,9 +383,7 @@ Partial Class Inventory_SearchDocumentPrefinish
             strStatusQuery = docStatus
         End If
 
-        Dim lists As New List(Of POSInventoryPOROModule.SearchDocumentResult_Data)
-        lists = objInv.PrefinishDocument_SearchDocument(strStatusQuery, startDate, endDate, strInvQuery)
-        ShowReport(lists)
+        ShowReport(objInv.PrefinishDocument_SearchDocument(strStatusQuery, startDate, endDate, strInvQuery))
     End Sub
     Function LoadNewDocument(ByVal ShopID As Integer, ByVal DocID As Integer, ByVal oldShopID As Integer, ByVal oldDocID As Integer, ByRef resultText As String) As Boolean
         If (objInv.PrefinishDocument_LoadPrefinishDocument(DocID, ShopID, oldDocID, oldShopID, docData, resultText)) Then
@@ -422,13 +418,12 @@ Partial Class Inventory_SearchDocumentPrefinish
             RdoDoce_DdlYear.SelectedValue > -1 And RdoDoce_DdlMonth.SelectedValue > -1 And RdoDoce_DdlDay.SelectedValue > -1) Then
             Dim tempDueDateStart As DateTime = New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), Math.Min(CInt(RdoDocs_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue))))
             Dim tempDueDateEnd As DateTime = New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), Math.Min(CInt(RdoDoce_DdlDay.SelectedValue), DateTime.DaysInMonth(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue))))
-            SearchDocument(CInt(documentTypeID), CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
+            SearchDocument(documentTypeID, CInt(ddlDocumentStatus.SelectedValue), CInt(ddlInv.SelectedValue), tempDueDateStart, tempDueDateEnd, InvId)
         End If
     End Sub
 
     Protected Sub btnBack_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBack.ServerClick
-        Dim namePageForm As String = ""
-        namePageForm = HttpUtility.UrlEncode(requestFormID) & ".aspx?Action=" & ActionForm.LoadOldDocument & pms_url
+        Dim namePageForm As String = HttpUtility.UrlEncode(requestFormID) & ".aspx?Action=" & ActionForm.LoadOldDocument & pms_url
         Response.Redirect(namePageForm & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID"))
     End Sub
 End Class
