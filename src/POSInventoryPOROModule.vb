@@ -15,7 +15,7 @@ Namespace POSInventoryPOROModule
         Inherits SearchDocumentResult_Data
     End Class
     Public Class POSInventoryPOROModule
-        Private Const PrefinishDocumentTypeID As Integer = 12
+        Public Const PrefinishDocumentTypeID As Integer = 12
         Private Const PrefinishDocumentQuery As String = "SELECT DocumentID, ShopID, DocumentStatus, DocumentNumber, DATE_FORMAT(DocumentDate, '%d/%m/%Y') AS DocumentDate, DocumentNote FROM Document WHERE DocumentTypeID = @p0 AND "
         Private objDB As CDBUtil
         Private objCnn As MySqlConnection

@@ -106,7 +106,7 @@ Partial Class Inventory_SearchDocumentPrefinish
             RdoDoce_DdlDay.SelectedValue = Now.Day
             ShopInfo()
             If Request.QueryString("ROPOAction") IsNot Nothing Then
-                If ROPOAction = 1 Then
+                If ROPOAction = ActionSearchForm.SearchDocumentForCreateROPO Then
                     ShowDocumentStatus(ActionSearchForm.SearchDocumentForCreateROPO)
                 Else
                     ShowDocumentStatus(ActionSearchForm.SearchDocumentNormal)
@@ -137,7 +137,7 @@ Partial Class Inventory_SearchDocumentPrefinish
             btnBack.InnerText = ListLangData(0).Lang
             btnSearchDocument.InnerText = ListLangData(1).Lang
             ListLangData = pRoMiSeLanguage.ListLangInfo(10008, 2, -1, langID, xmlPath)
-            If ROPOAction = 1 Then
+            If ROPOAction = ActionSearchForm.SearchDocumentForCreateROPO Then
                 lb1.Text = ListLangData(7).Lang
             Else
                 lb1.Text = ListLangData(0).Lang
@@ -361,7 +361,7 @@ Partial Class Inventory_SearchDocumentPrefinish
     Sub SearchDocument(ByVal documentTypeID As Integer, ByVal docStatus As Integer, ByVal docInvID As Integer, ByVal startDate As Date, ByVal endDate As Date, ByVal vendorShopID As Integer)
         Dim errMsg As String = ""
         Dim listInv As New List(Of POSInventoryPOROModule.ListInventory_Data)
-        objInv.ListInventoryName(staffRoleID, 12, listInv, errMsg)
+        objInv.ListInventoryName(staffRoleID, PrefinishDocumentTypeID, listInv, errMsg)
         Dim strInvQuery As String = ""
         If docInvID = -1 Then
             If listInv.Count > 0 Then
